@@ -1,0 +1,4 @@
+''' <summary>
+''' Callback with no arguments, used for connection updates.
+''' </summary>
+Public Delegate Sub ConnectInvoker()
