@@ -8,6 +8,8 @@ Partial Public Class Form1
 
     Friend WithEvents picBradeza As System.Windows.Forms.PictureBox
     Friend WithEvents picGarneno As System.Windows.Forms.PictureBox
+    Friend WithEvents picAlsara As System.Windows.Forms.PictureBox
+    Friend WithEvents picLanvovex As System.Windows.Forms.PictureBox
 #End Region
 
 End Class
