@@ -330,15 +330,17 @@ Partial Public Class Form1
         End If
 
         ' Storage fires every 60 s and repeats. The reading timer fires once after 10 s and must
-        ' be started again for each wait. Elapsed runs on a thread-pool thread, since no
-        ' SynchronizingObject is set.
+        ' be started again for each wait. Elapsed runs on the UI thread, through the form as
+        ' SynchronizingObject, since both handlers touch controls.
         myStorageTimer = New Timers.Timer(60000)
         AddHandler myStorageTimer.Elapsed, AddressOf Me.StorageTimeout
         myStorageTimer.AutoReset = True
+        myStorageTimer.SynchronizingObject = Me
 
         myReadingTimer = New Timers.Timer(10000)
         AddHandler myReadingTimer.Elapsed, AddressOf Me.ReadingTimeout
         myReadingTimer.AutoReset = False
+        myReadingTimer.SynchronizingObject = Me
 
 
         ' Handlers are attached before anything can send, so every frame gets logged.

@@ -61,8 +61,8 @@ Partial Public Class Form1
     Private sStorageHeaders(3) As String
 
     ''' <summary>
-    ''' Like myReadingTimer, this is a System.Timers.Timer, so its Elapsed handler does not run on
-    ''' the UI thread. It holds Nothing until it is created.
+    ''' Like myReadingTimer, this is a System.Timers.Timer, so its Elapsed handler runs on the UI
+    ''' thread only through SynchronizingObject. It holds Nothing until it is created.
     ''' </summary>
     Private myStorageTimer As Timers.Timer
 

@@ -50,6 +50,13 @@ Public Class Window
         Return sFolder
     End Function
 
+    ''' <summary>A new data folder whose counters.xml holds counters of one family, "alias=id", none ticked.</summary>
+    Public Shared Function WithCounters(ByVal sType As String, ParamArray sCounters() As String) As String
+        Dim sFolder As String = NewFolder()
+        File.WriteAllText(Path.Combine(sFolder, "counters.xml"), "<counters>" & String.Concat(sCounters.Select(Function(s) String.Format("<counter ID=""{0}""><id>{1}</id><type>{2}</type><poll>No</poll></counter>", s.Split("="c)(0), s.Split("="c)(1), sType))) & "</counters>")
+        Return sFolder
+    End Function
+
     Public Function FilePath(ByVal sName As String) As String
         Return Path.Combine(Folder, sName)
     End Function
