@@ -161,6 +161,11 @@ Partial Public Class Form1
     End Sub
 
 
+    ' The float byte order chosen in boxFloatFormat: BE is 1, LE is 0 (see ParseDataModbus).
+    Private Sub rbtnBE_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbtnBE.CheckedChanged
+        nRtuFloatFormat = IIf(rbtnBE.Checked, 1, 0)
+    End Sub
+
     Private Sub DiagCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DiagCopy.Click
         Dim sb As StringBuilder
         Dim i As Integer
