@@ -511,8 +511,9 @@ Partial Public Class Form1
             boxEnergy.Enabled = False
             ' The poll flags still held in myHashPoll belong to the protocol being left, so they
             ' are saved under "Rs485" before FillInPollList clears and rebuilds the table.
-            ' Reversing these calls would lose them.
-            SetPolls("Rs485")
+            ' Reversing these calls would lose them. At start the poll list is still empty and
+            ' holds no flags to save.
+            If listPoll.Items.Count > 0 Then SetPolls("Rs485")
             FillInPollList()
             FillInCounterLists()
         End If
@@ -542,7 +543,7 @@ Partial Public Class Form1
             listCOMStopBits.Text = "1"
             ' Same order as the Modbus handler: the flags of the protocol being left are saved
             ' under "Modbus" before the poll list is rebuilt for Rs485.
-            SetPolls("Modbus")
+            If listPoll.Items.Count > 0 Then SetPolls("Modbus")
             FillInPollList()
             FillInCounterLists()
         End If

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Threading
 
 ' J1: starting the program.
 Public Class StartTests
@@ -37,5 +36,40 @@ Public Class StartTests
         Finally
             File.Delete(sMarker)
         End Try
+    End Sub
+
+    <Theory>
+    <InlineData("it-IT", "Contatori|Comunicazione|Impostazioni", "Tutti i campi devono essere riempiti")>
+    <InlineData("de-DE", "Zähler|Datenübertragung|Einstellungen", "Alle Felder müssen ausgefüllt werden")>
+    Public Sub CaptionsAndMessagesFollowTheCurrentCulture(ByVal sCulture As String, ByVal sTabs As String, ByVal sMessage As String)
+        Dim myCulture As CultureInfo = Application.CurrentCulture
+        Application.CurrentCulture = New CultureInfo(sCulture)
+        Try
+            Using w As New Window()
+                Assert.Equal(sTabs, String.Join("|", w.Form.TabControl1.TabPages.Cast(Of TabPage).Select(Function(p) p.Text)))
+                w.Press(w.Form.btnNewCounter)
+                w.Press(w.Form.btnNewCounter)
+                Assert.Equal({sMessage}, w.Messages)
+            End Using
+        Finally
+            Application.CurrentCulture = myCulture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheCustomerValueShowsThatCustomersLogo()
+        Using w As New Window(sCustomer:="Siemens")
+            w.Show(w.Form.picSiemens)
+            Assert.True(w.Form.picSiemens.Visible)
+            Assert.False(w.Form.picDordanor.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingDataFolderEndsTheProgram()
+        Using w As New Window(Path.Combine(Path.GetTempPath(), "mm-missing-" & Guid.NewGuid().ToString("N")))
+            Assert.Equal("Installation folder not found. Install again the application", w.Messages(0))
+            Assert.False(w.Form.Visible)
+        End Using
     End Sub
 End Class

@@ -96,14 +96,16 @@ Public Class Window
 
     Private Sub myCloser_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles myCloser.Tick
         For Each myForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If myForm Is Form OrElse Not myAnswered.Add(myForm) Then Continue For
+            If myForm Is Form OrElse Not myForm.Visible Then Continue For
             Dim myText As FieldInfo = myForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            If myText IsNot Nothing Then
+            If myText Is Nothing Then
+                ' The folder dialog's form is kept for its next showing, so it is answered anew.
+                Form.FolderBrowserDialog1.SelectedPath = ChosenFolder
+                myForm.DialogResult = DialogResult.None
+                myForm.DialogResult = If(ChosenFolder Is Nothing, DialogResult.Cancel, DialogResult.OK)
+            ElseIf myAnswered.Add(myForm) Then
                 Messages.Add(CStr(myText.GetValue(myForm)))
                 myForm.DialogResult = Answer
-            Else
-                Form.FolderBrowserDialog1.SelectedPath = ChosenFolder
-                myForm.DialogResult = If(ChosenFolder Is Nothing, DialogResult.Cancel, DialogResult.OK)
             End If
         Next
     End Sub
