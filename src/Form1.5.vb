@@ -93,6 +93,7 @@ Partial Public Class Form1
     ' PROZESSINGDATA: btnStop_Click
     ' --------------------------------------------------------------------------------------
     Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
+        bStorageActive = False
         bStorageWithTimer = False
 
         btnStart.Enabled = True
