@@ -239,8 +239,8 @@ Public Class Rs485_Modbus_Protocol
                 Return False
             End If
         Next
-        ' Modbus unicast addresses run from 1 to 247. Non-digits are rejected above, before CInt.
-        If CInt(sAdr) = 0 Or CInt(sAdr) > 247 Then
+        ' Modbus unicast addresses run from 1 to 247. Non-digits are rejected above, before Val.
+        If Val(sAdr) = 0 Or Val(sAdr) > 247 Then
             SetError(ErrCodes.INVALID_MODBUS_ADR)
             Return False
         End If
@@ -281,16 +281,17 @@ Public Class Rs485_Modbus_Protocol
         End Select
     End Function
     Public Function GetValue(ByVal nIndex As Integer) As String
+        If _Protocol = Protocols.MODBUS_RTU Or _Protocol = Protocols.MODBUS_ASCII Then nIndex = GetQuantityIndex(nIndex)
         If nIndex = OUT_OF_BOUND Then
             SetError(ErrCodes.INDEX_OUT_OF_BOUNDARY)
             Return ""
         End If
-        ' RS485 values are positional. Modbus ones go through GetQuantityIndex. NONE and CONFIG
-        ' return Nothing.
+        ' RS485 values are positional. Modbus ones went through GetQuantityIndex above. NONE and
+        ' CONFIG return Nothing.
         If _Protocol = Protocols.RS485 Or _Protocol = Protocols.OLD_RS485 Then
             Return sValues(nIndex)
         ElseIf _Protocol = Protocols.MODBUS_RTU Or _Protocol = Protocols.MODBUS_ASCII Then
-            Return sValues(GetQuantityIndex(nIndex))
+            Return sValues(nIndex)
         End If
         Return Nothing
     End Function
@@ -789,8 +790,7 @@ Public Class Rs485_Modbus_Protocol
         End If
         If Protocol = Protocols.MODBUS_ASCII Then
             nCrc = ModbusAsciiLrc(myBuffer, 0, nRead - 1)
-            ' Only the low four bits of the received LRC are compared with the computed one.
-            If (myBuffer(nRead - 1) And &HF) <> (nCrc And &HF) Then
+            If myBuffer(nRead - 1) <> (nCrc And &HFF) Then
                 SetError(ErrCodes.CRC_ERROR)
                 Return False
             End If

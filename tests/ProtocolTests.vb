@@ -96,6 +96,7 @@ Public Class ProtocolTests
             Assert.False(myRMP.ModbusWriteSingleRegister("7", 5000, 1))
             Assert.Equal(P.ErrCodes.INVALID_REGISTER_ADDRESS, CType(myRMP.ErrorCode, P.ErrCodes))
             Assert.True(wire.Received("07 86 02"))
+            Assert.Equal("", myRMP.GetValue(0))
             myRMP.CloseComPort()
         End Using
     End Sub
