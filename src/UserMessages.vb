@@ -129,7 +129,7 @@ Public Class UserMessages
                     "Wechsel des Datenübertragungsformats bestätigen?", _
                     "Schreiben des Verzeichnisses bestätigen?", _
                     "Installation folder not found. Install again the application", _
-                    "Il file è già in uso da un altro processo", _
+                    "Die Datei wird bereits von einem anderen Prozess verwendet", _
                     "Last"}
 
         ' Same order as the German array. Index 1 uses Chr(13), a bare carriage return, where the
@@ -192,7 +192,7 @@ Public Class UserMessages
                     "All the fields must be filled", _
                     "This interface name is already in the list", _
                     "Interface added", _
-                    "Do you really want to remove the counter?", _
+                    "Do you really want to remove the interface?", _
                     "List exported to ", _
                     "List imported", _
                     "File counters.xml not found!", _
@@ -216,7 +216,7 @@ Public Class UserMessages
                     "Do you confirm the transmission data format changing?", _
                     "Do you confirm the registry writing?", _
                     "Installation folder not found. Install again the application", _
-                "Il file è già in uso da un altro processo", _
+                "The file is already in use by another process", _
                     "Last"}
 
     End Sub

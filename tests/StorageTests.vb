@@ -82,7 +82,7 @@ Public Class StorageTests
             Using myLock As New FileStream(w.FilePath("Main.csv"), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
                 StartPolling(w)
             End Using
-            Assert.Equal("Il file è già in uso da un altro processo", w.Messages.Last())
+            Assert.Equal("The file is already in use by another process", w.Messages.Last())
             Assert.Equal("Start", w.Form.btnRead.Text)
         End Using
     End Sub
