@@ -300,6 +300,7 @@ Partial Public Class Form1
                 Exit Sub
             End If
             sCustomer = myDir.GetValue("Customer")
+            myDir.Close()
             ' Each name is listed in several spellings. Any other value leaves every logo hidden.
             Select Case sCustomer
                 Case "Dordanor"
@@ -428,15 +429,22 @@ Partial Public Class Form1
         ' The lookup matches the attribute named ID. The other methods read the alias as the first
         ' attribute, so the two must be the same attribute. If no node matches, myNode is Nothing,
         ' reading it throws, and the function returns False.
-        myNode = myRoot.SelectSingleNode("counter[@ID='" & sAlias & "']")
+        myNode = myRoot.SelectSingleNode("counter[@ID=" & XPathLiteral(sAlias) & "]")
         Try
-            sID = myNode("id").InnerXml
+            sID = myNode("id").InnerText
             sType = myNode("type").InnerXml
             sPoll = myNode("poll").InnerXml
         Catch
             Return False
         End Try
         Return True
+    End Function
+
+    ''' <summary>
+    ''' Quotes an alias for the XPath queries. Each apostrophe in it is joined in through concat.
+    ''' </summary>
+    Private Function XPathLiteral(ByVal sText As String) As String
+        Return "concat('" & Replace(sText, "'", "', ""'"", '") & "', '')"
     End Function
 
     ''' <summary>
@@ -730,7 +738,7 @@ Partial Public Class Form1
                             Exit Sub
                         End If
                     Next
-                    If CType(txtCounterID.Text, Integer) = 0 Or CType(txtCounterID.Text, Integer) > 254 Then
+                    If Val(txtCounterID.Text) = 0 Or Val(txtCounterID.Text) > 254 Then
                         MsgBox(myMsg.GetString(4), MsgBoxStyle.Critical)
                         Exit Sub
                     End If
@@ -808,6 +816,7 @@ Partial Public Class Form1
                 File.SetAttributes(CountersXml, FileAttributes.Normal)
                 MsgBox(myMsg.GetString(16), MsgBoxStyle.Information)
                 FillInCounterLists()
+                FillInPollList()
                 CleanUpCounterPage()
             Else
                 ' Shows the same message used when counters.xml is missing.

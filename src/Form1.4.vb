@@ -100,7 +100,7 @@ Partial Public Class Form1
                 ' entry being edited. The replaced entry moves to the end of the file.
                 If nAction = 0 Or nAction = 2 Then
                     'Remove node from list
-                    xNewNode = xRoot.SelectSingleNode("counter[@ID='" & sAlias & "']")
+                    xNewNode = xRoot.SelectSingleNode("counter[@ID=" & XPathLiteral(sAlias) & "]")
                     xRoot.RemoveChild(xNewNode)
                 End If
 
@@ -129,7 +129,7 @@ Partial Public Class Form1
 
                     'ID
                     xElement = xmlDoc.CreateElement("id")
-                    xElement.InnerXml = sID
+                    xElement.InnerText = sID
                     xItem.AppendChild(xElement)
 
                     'TYPE
@@ -506,8 +506,8 @@ Partial Public Class Form1
                 Exit Sub
             End If
         Next I
-        ' The watchdog must be digits only and at most 999.
-        If CType(txtProdWatchDog.Text, Integer) > 999 Then
+        ' The watchdog must be digits only, not empty, and at most 999.
+        If txtProdWatchDog.Text = "" Or Val(txtProdWatchDog.Text) > 999 Then
             MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
             Exit Sub
         End If
@@ -651,6 +651,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnWriteSingleRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnWriteSingleRegister.Click
+        If txtWriteValue.Text = "" Then
+            MsgBox(myMsg.GetString(2), MsgBoxStyle.Critical)
+            Exit Sub
+        End If
         If MsgBox(myMsg.GetString(30), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If

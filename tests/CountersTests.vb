@@ -4,7 +4,7 @@ Public Class CountersTests
     Private Shared Function Counter(ByVal w As Window, ByVal sAlias As String) As XmlNode
         Dim xDoc As New XmlDocument
         xDoc.Load(w.FilePath("counters.xml"))
-        Return xDoc.DocumentElement.SelectSingleNode("counter[@ID='" & sAlias & "']")
+        Return xDoc.DocumentElement.ChildNodes.Cast(Of XmlNode).FirstOrDefault(Function(x) x.Attributes("ID").Value = sAlias)
     End Function
 
     <Fact>
@@ -29,6 +29,7 @@ Public Class CountersTests
     <Theory>
     <InlineData("", "3", "All the fields must be filled")>
     <InlineData("Hall", "248", "Invalid Modbus address")>
+    <InlineData("Hall", "99999999999", "Invalid Modbus address")>
     <InlineData("Kitchen", "3", "This interface name is already in the list")>
     Public Sub AddRefusesAnEmptyFieldABadAddressAndADuplicateAlias(ByVal sAlias As String, ByVal sID As String, ByVal sMessage As String)
         Using w As New Window(Window.WithCounters("Modbus", "Kitchen=12"))
@@ -52,6 +53,9 @@ Public Class CountersTests
             w.Form.txtCounterID.Text = "1x"
             w.Press(w.Form.btnChangeCounter)
             Assert.Equal({"Invalid Modbus address"}, w.Messages)
+            w.Form.txtCounterID.Text = "99999999999"
+            w.Press(w.Form.btnChangeCounter)
+            Assert.Equal({"Invalid Modbus address", "Invalid Modbus address"}, w.Messages)
             w.Form.txtCounterID.Text = "14"
             w.Press(w.Form.btnChangeCounter)
             Assert.Equal("Counter modified", w.Messages.Last())
@@ -61,13 +65,14 @@ Public Class CountersTests
 
     <Fact>
     Public Sub RemoveDropsTheCounterFromTheFileAndEveryList()
-        Using w As New Window(Window.WithCounters("Modbus", "Kitchen=12", "Hall=3"))
-            w.Tick("Kitchen", True)
+        Using w As New Window(Window.WithCounters("Modbus", "Bob's kitchen=12", "Hall=3"))
+            w.Tick("Bob's kitchen", True)
             w.Show(w.Form.listCounters)
-            w.Form.listCounters.SelectedItem = "Kitchen"
+            w.Form.listCounters.SelectedItem = "Bob's kitchen"
+            Assert.Equal("12", w.Form.txtCounterID.Text)
             w.Press(w.Form.btnDeleteCounter)
-            Assert.Equal({"Do you really want to remove the counter?"}, w.Messages)
-            Assert.Null(Counter(w, "Kitchen"))
+            Assert.Equal({"Do you really want to remove the interface?"}, w.Messages)
+            Assert.Null(Counter(w, "Bob's kitchen"))
             Assert.Equal({"Hall"}, w.Form.listCounters.Items.Cast(Of String))
             Assert.Equal({"Hall"}, w.Form.listCmdCounters.Items.Cast(Of String))
             Assert.Equal({"Hall"}, w.Form.listPoll.Items.Cast(Of String))
@@ -89,6 +94,7 @@ Public Class CountersTests
             Assert.Equal("List imported", w.Messages.Last())
             Assert.Equal({"Hall"}, w.Form.listCounters.Items.Cast(Of String))
             Assert.NotNull(Counter(w, "Hall"))
+            Assert.Equal({"Hall"}, w.Form.listPoll.Items.Cast(Of String))
         End Using
     End Sub
 

@@ -87,6 +87,7 @@ Public Class SettingsCommandTests
     <Theory>
     <InlineData("1000")>
     <InlineData("4a")>
+    <InlineData("")>
     Public Sub AWatchdogOver999OrNotANumberIsRefused(ByVal sWatchDog As String)
         Using wire As New Wire(METERS), w As Window = Open()
             w.Form.txtProdWatchDog.Text = sWatchDog
@@ -107,6 +108,8 @@ Public Class SettingsCommandTests
 
             w.Form.listWriteRegister.Text = "4117"
             Assert.Equal("Enable changes", w.Form.lblWriteRegisterDescription.Text)
+            w.Press(w.Form.btnWriteSingleRegister)
+            Assert.Equal("Missing Data field content", w.Messages.Last())
             w.Form.txtWriteValue.Text = "5"
             w.Press(w.Form.btnWriteSingleRegister)
             Assert.True(wire.Received("RX 07 06 10 14 00 05"))
