@@ -747,6 +747,8 @@ Partial Public Class Form1
                 If UpdateCountersXml(2, CType(listCounters.SelectedItem, String), txtCounterID.Text, rbtnRs485.Checked, "No") = False Then
                     Exit Sub
                 End If
+                ' A ticked counter is polled at its new ID or address from now on.
+                If myHashPoll.ContainsKey(listCounters.SelectedItem) Then myHashPoll(listCounters.SelectedItem) = txtCounterID.Text
                 MsgBox(myMsg.GetString(10), MsgBoxStyle.Information)
                 CleanUpCounterPage()
                 SetCPanelControls(0, False, True, False, False)

@@ -64,6 +64,22 @@ Public Class CountersTests
     End Sub
 
     <Fact>
+    Public Sub ATickedCounterIsPolledAtItsChangedAddress()
+        Using wire As New Wire("5 4 int 3 0 1 100.25" & vbLf), w As New Window(Window.WithCounters("Modbus", "Flat=9"))
+            w.Tick("Flat", True)
+            w.Show(w.Form.listCounters)
+            w.Form.listCounters.SelectedItem = "Flat"
+            w.Press(w.Form.btnChangeCounter)
+            w.Form.txtCounterID.Text = "5"
+            w.Press(w.Form.btnChangeCounter)
+            w.Press(w.Form.btnRead)
+            Assert.True(Window.WaitFor(Function() w.Form.lstReadings.Items.Cast(Of String).Contains("Active energy T1,import L1 (kWh)".PadRight(46) & "100.25") OrElse w.Form.lstStatus.Items.Contains("No Answer"), 30))
+            Assert.False(w.Form.lstStatus.Items.Contains("No Answer"))
+            w.Press(w.Form.btnRead)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemoveDropsTheCounterFromTheFileAndEveryList()
         Using w As New Window(Window.WithCounters("Modbus", "Bob's kitchen=12", "Hall=3"))
             w.Tick("Bob's kitchen", True)
