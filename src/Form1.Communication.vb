@@ -4,10 +4,10 @@ Partial Public Class Form1
     Inherits Form
 
     Private Sub btnNewCounter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewCounter.Click
-        ' Two-step button. In state 0 the first press opens the fields (state 1, caption Add). The
-        ' next press validates and saves.
-        If nCPanelState = 0 Then
-            SetCPanelControls(1, True, True, True, False)
+        ' Two-step button. In CPANEL_NEW the first press opens the fields (CPANEL_ADD, caption Add).
+        ' The next press validates and saves.
+        If nCPanelState = CPANEL_NEW Then
+            SetCPanelControls(CPANEL_ADD, True, True, True, False)
             CleanUpCounterPage()
             If rbtnModbus.Checked = True Then
                 ' Modbus counters start with the address "001".
@@ -15,7 +15,7 @@ Partial Public Class Form1
             End If
         Else
             If txtAliasName.Text = "" Or txtCounterID.Text = "" Then
-                MsgBox(myMsg.GetString(11), MsgBoxStyle.Critical)
+                MsgBox(myMsg.GetString(UserMessages.Codes.FILL_IN_ALL_FIELDS), MsgBoxStyle.Critical)
                 Exit Sub
             End If
             If rbtnModbus.Checked = True Then
@@ -25,12 +25,12 @@ Partial Public Class Form1
                 End If
             End If
             ' UpdateCountersXml shows its own message on failure, so this only exits.
-            If UpdateCountersXml(1, txtAliasName.Text, txtCounterID.Text, rbtnRs485.Checked, "No") = False Then
+            If UpdateCountersXml(XML_ADD, txtAliasName.Text, txtCounterID.Text, rbtnRs485.Checked, "No") = False Then
                 Exit Sub
             End If
-            MsgBox(myMsg.GetString(13), MsgBoxStyle.Information)
+            MsgBox(myMsg.GetString(UserMessages.Codes.INTERFACE_ADDED), MsgBoxStyle.Information)
             CleanUpCounterPage()
-            SetCPanelControls(0, False, True, False, False)
+            SetCPanelControls(CPANEL_NEW, False, True, False, False)
             FillInCounterLists()
             FillInPollList()
         End If
@@ -47,11 +47,11 @@ Partial Public Class Form1
     Private Sub listCounters_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles listCounters.SelectedIndexChanged
         txtAliasName.Text = listCounters.SelectedItem
         GetCounterRecord(listCounters.SelectedItem, txtCounterID.Text, sCounterType, sCounterPoll)
-        SetCPanelControls(0, False, True, True, True)
+        SetCPanelControls(CPANEL_NEW, False, True, True, True)
     End Sub
     ''' <summary>
-    ''' nState is kept in nCPanelState. 1 means entering a new counter, 2 a change waiting for
-    ''' confirmation, anything else idle.
+    ''' nState is kept in nCPanelState. CPANEL_ADD means entering a new counter, CPANEL_CHANGE a
+    ''' change waiting for confirmation, anything else idle.
     ''' </summary>
     Private Sub SetCPanelControls(ByVal nState As Integer, _
                                 ByVal bFieldsState As Boolean, ByVal bAddState As Boolean, _
@@ -64,11 +64,11 @@ Partial Public Class Form1
         btnDeleteCounter.Enabled = bRemoveState
         btnChangeCounter.Enabled = bChangeState
         nCPanelState = nState
-        If nState = 1 Then
+        If nState = CPANEL_ADD Then
             btnNewCounter.Text = myMsg.btnAdd
             btnDeleteCounter.Text = myMsg.btnCancel
             btnChangeCounter.Text = myMsg.btnChange
-        ElseIf nState = 2 Then
+        ElseIf nState = CPANEL_CHANGE Then
             btnNewCounter.Text = myMsg.btnNew
             btnDeleteCounter.Text = myMsg.btnRemove
             btnChangeCounter.Text = myMsg.btnConfirm
@@ -81,9 +81,9 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' nAction 0 removes the counter named sAlias, 1 adds a new one after a duplicate check, and 2
-    ''' replaces it (remove, then add). Returns True only after the file is saved. Otherwise message
-    ''' 9 is shown and False returned.
+    ''' XML_REMOVE removes the counter named sAlias, XML_ADD adds a new one after a duplicate check,
+    ''' and XML_CHANGE replaces it (remove, then add). Returns True only after the file is saved.
+    ''' Otherwise DB_UPDATE_FAILURE is shown and False returned.
     ''' </summary>
     Private Function UpdateCountersXml(ByVal nAction As Integer, ByVal sAlias As String, ByVal sID As String, ByVal bRs485 As Boolean, ByVal sPoll As String) As Boolean
         Dim xmlDoc As XmlDocument = New XmlDocument()
@@ -98,25 +98,25 @@ Partial Public Class Form1
 
                 ' For a change the old node goes first, so the duplicate check never meets the
                 ' entry being edited. The replaced entry moves to the end of the file.
-                If nAction = 0 Or nAction = 2 Then
+                If nAction = XML_REMOVE Or nAction = XML_CHANGE Then
                     'Remove node from list
                     xNewNode = xRoot.SelectSingleNode("counter[@ID=" & XPathLiteral(sAlias) & "]")
                     xRoot.RemoveChild(xNewNode)
                 End If
 
                 'Check for existing Counter
-                If nAction = 1 Then
+                If nAction = XML_ADD Then
                     For Each xNewNode In xRoot.ChildNodes
                         ' Compares the first attribute, which is the ID attribute written below.
                         If xNewNode.Attributes.Item(0).Value = sAlias Then
-                            MsgBox(myMsg.GetString(12), MsgBoxStyle.Critical)
+                            MsgBox(myMsg.GetString(UserMessages.Codes.ALIAS_ALREADY_IN_LIST), MsgBoxStyle.Critical)
                             UpdateCountersXml = False
                             Exit Function
                         End If
                     Next xNewNode
                 End If
 
-                If nAction = 2 Or nAction = 1 Then
+                If nAction = XML_CHANGE Or nAction = XML_ADD Then
                     Dim xItem, xElement As XmlElement
                     Dim sNamespace As String
                     xItem = xmlDoc.CreateElement("counter")
@@ -145,7 +145,7 @@ Partial Public Class Form1
                     xElement = xmlDoc.CreateElement("poll")
                     ' A new counter always starts unpolled whatever sPoll holds. Only a change
                     ' keeps the caller's poll value.
-                    If nAction = 1 Then
+                    If nAction = XML_ADD Then
                         xElement.InnerXml = "No"
                     Else
                         xElement.InnerXml = sPoll
@@ -165,7 +165,7 @@ Partial Public Class Form1
         Catch
         End Try
 
-        MsgBox(myMsg.GetString(9), MsgBoxStyle.Critical)
+        MsgBox(myMsg.GetString(UserMessages.Codes.DB_UPDATE_FAILURE), MsgBoxStyle.Critical)
         UpdateCountersXml = False
     End Function
 
@@ -177,25 +177,25 @@ Partial Public Class Form1
         ' must pass before CType.
         For I = 0 To txtPollTimeout.Text.Length - 1
             If Char.IsNumber(txtPollTimeout.Text(I)) = False Then
-                MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
+                MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_TIMEOUT), MsgBoxStyle.Critical)
                 Exit Sub
             End If
         Next
 
         If txtPollTimeout.Text = "" Then
-            MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
+            MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_TIMEOUT), MsgBoxStyle.Critical)
             Exit Sub
         End If
 
         ' The accepted poll period is 1 to 3600 seconds.
         If CType(txtPollTimeout.Text, Integer) = 0 Or _
           CType(txtPollTimeout.Text, Integer) > 3600 Then
-            MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
+            MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_TIMEOUT), MsgBoxStyle.Critical)
             Exit Sub
         End If
 
         If myHashPoll.Count = 0 Then
-            MsgBox(myMsg.GetString(5), MsgBoxStyle.Information)
+            MsgBox(myMsg.GetString(UserMessages.Codes.NO_COUNTERS_IN_POLL), MsgBoxStyle.Information)
             Exit Sub
         End If
 
@@ -203,7 +203,7 @@ Partial Public Class Form1
         If btnRead.Text = myMsg.btnStart Then
             If bStorageActive Then
                 If RetStoreFileIsOpen(sCounter) Then
-                    MsgBox(myMsg.GetString(32), MsgBoxStyle.Information)
+                    MsgBox(myMsg.GetString(UserMessages.Codes.FILE_OPENED), MsgBoxStyle.Information)
                     Exit Sub
                 End If
             End If
@@ -368,9 +368,8 @@ Partial Public Class Form1
                 lblComState.Text = myRMP.GetErrorMessage
             End If
         Else
-            ' Error code 1 also goes to the status as no answer. Other codes only update the
-            ' label.
-            If myRMP.ErrorCode = 1 Then
+            ' NO_ANSWER also goes to the status. Other codes only update the label.
+            If myRMP.ErrorCode = Rs485_Modbus_Protocol.ErrCodes.NO_ANSWER Then
                 Me.UpdateStatus("No Answer")
                 lblComState.Text = myRMP.GetErrorMessage
             Else
@@ -438,7 +437,7 @@ Partial Public Class Form1
     End Sub
     Private Sub btnChip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChip.Click
 
-        If MsgBox(myMsg.GetString(26), MsgBoxStyle.Question Or MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_CHANGE_PROTOCOL), MsgBoxStyle.Question Or MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
 
@@ -471,15 +470,15 @@ Partial Public Class Form1
                 ' remove from the Display Readings list the item 
                 listDisplayReadings.Items.Remove(sCounter)
 
-                ' Action 0 uses only the alias. The other arguments have no effect there.
-                UpdateCountersXml(0, sCounter, "", cmbModbusLan.SelectedIndex <> 0, "")
+                ' XML_REMOVE uses only the alias. The other arguments have no effect there.
+                UpdateCountersXml(XML_REMOVE, sCounter, "", cmbModbusLan.SelectedIndex <> 0, "")
                 FillInCounterLists()
 
                 boxSetModbus.Enabled = False
                 boxEnergy.Enabled = False
                 boxChip.Enabled = False
 
-                MsgBox(myMsg.GetString(28), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CHIP_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If
@@ -492,7 +491,7 @@ Partial Public Class Form1
 
 
     Private Sub btnProdConfigura_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProdConfigura.Click
-        If MsgBox(myMsg.GetString(27), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_CONFIG_PRODUCT), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -502,13 +501,13 @@ Partial Public Class Form1
         'verify if the notifs are numbers
         For I = 0 To txtProdWatchDog.Text.Length - 1
             If Char.IsNumber(txtProdWatchDog.Text(I)) = False Then
-                MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
+                MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_TIMEOUT), MsgBoxStyle.Critical)
                 Exit Sub
             End If
         Next I
         ' The watchdog must be digits only, not empty, and at most 999.
         If txtProdWatchDog.Text = "" Or Val(txtProdWatchDog.Text) > 999 Then
-            MsgBox(myMsg.GetString(20), MsgBoxStyle.Critical)
+            MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_TIMEOUT), MsgBoxStyle.Critical)
             Exit Sub
         End If
 
@@ -517,7 +516,7 @@ Partial Public Class Form1
 
             If myRMP.ProductConfiguration(listProdTipo.Text, listProdProtocollo.Text, _
                                           txtProdWatchDog.Text, chkProdProtocolloDinamico.Checked) Then
-                MsgBox(myMsg.GetString(8), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CONFIG_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If
@@ -529,7 +528,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnResetEnergy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetEnergy.Click
-        If MsgBox(myMsg.GetString(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_ENERGY_RESET), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -548,7 +547,7 @@ Partial Public Class Form1
 
 
             If myRMP.ResetEnergyCounters(sAddress, chkActive.Checked, chkReactive.Checked) Then
-                MsgBox(myMsg.GetString(1), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.TX_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If
@@ -569,7 +568,7 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        If MsgBox(myMsg.GetString(27), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_CONFIG_PRODUCT), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
 
@@ -581,7 +580,7 @@ Partial Public Class Form1
             If myRMP.SendModbusConfiguration(IIf(rbtnSetModbusRTU.Checked = True, True, False), txtSetAddress.Text, _
                                    listSetSpeed.Text, listSetParity.Text, listSetStop.Text) Then
 
-                MsgBox(myMsg.GetString(8), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CONFIG_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If
@@ -592,7 +591,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnTestChangeDataFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestChangeDataFormat.Click
-        If MsgBox(myMsg.GetString(29), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_CHANGE_DATA_FORMAT), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -610,7 +609,7 @@ Partial Public Class Form1
             End If
 
             If myRMP.ChangeValueFormat(sAddress, rbtnTestFloat32.Checked) Then
-                MsgBox(myMsg.GetString(8), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CONFIG_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If
@@ -652,10 +651,10 @@ Partial Public Class Form1
 
     Private Sub btnWriteSingleRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnWriteSingleRegister.Click
         If txtWriteValue.Text = "" Then
-            MsgBox(myMsg.GetString(2), MsgBoxStyle.Critical)
+            MsgBox(myMsg.GetString(UserMessages.Codes.MISSING_DATA_FIELD), MsgBoxStyle.Critical)
             Exit Sub
         End If
-        If MsgBox(myMsg.GetString(30), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
+        If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_WRITING), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -675,7 +674,7 @@ Partial Public Class Form1
             ' The register list shows 1-based numbers and the call gets them minus one, so 4112
             ' goes out as 4111. Both texts must parse as integers.
             If myRMP.ModbusWriteSingleRegister(sAddress, CType(listWriteRegister.Text, Integer) - 1, CType(txtWriteValue.Text, Integer)) Then
-                MsgBox(myMsg.GetString(8), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CONFIG_SUCCESS), MsgBoxStyle.Information)
             Else
                 MsgBox(myRMP.GetErrorMessage, MsgBoxStyle.Critical)
             End If

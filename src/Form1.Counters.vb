@@ -76,7 +76,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Function CheckCountersXml() As Boolean
         If System.IO.File.Exists(CountersXml) = False Then
-            MsgBox(myMsg.GetString(17), MsgBoxStyle.Critical)
+            MsgBox(myMsg.GetString(UserMessages.Codes.FILE_NOT_FOUND), MsgBoxStyle.Critical)
             Return False
         End If
         Return True
@@ -295,7 +295,7 @@ Partial Public Class Form1
             ' A registry entry that is empty or points to a missing folder ends the program. Exit
             ' Sub keeps the rest of Load from running against that path.
             If PathXml = "" Or Directory.Exists(PathXml) = False Then
-                MsgBox(myMsg.GetString(31), MsgBoxStyle.Critical)
+                MsgBox(myMsg.GetString(UserMessages.Codes.MISSING_INSTALL_FOLDER), MsgBoxStyle.Critical)
                 System.Windows.Forms.Application.Exit()
                 Exit Sub
             End If
@@ -401,7 +401,7 @@ Partial Public Class Form1
         CleanUpCounterPage()
         UpdateStatus("Ready")
 
-        SetCPanelControls(0, False, True, False, False)
+        SetCPanelControls(CPANEL_NEW, False, True, False, False)
 
         'Initialize the storageheaders based on the values
         For n = 0 To 3
@@ -649,7 +649,7 @@ Partial Public Class Form1
         Catch
         End Try
         ' Reached both when counters.xml is missing and when loading or saving throws.
-        MsgBox(myMsg.GetString(9), MsgBoxStyle.Critical)
+        MsgBox(myMsg.GetString(UserMessages.Codes.DB_UPDATE_FAILURE), MsgBoxStyle.Critical)
         Return False
     End Function
     ''' <summary>
@@ -716,17 +716,17 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChangeCounter.Click
-        ' State 0 puts the panel into edit mode (state 2). State 2 validates and saves. Other
-        ' states do nothing.
+        ' CPANEL_NEW puts the panel into edit mode (CPANEL_CHANGE). CPANEL_CHANGE validates and
+        ' saves. Other states do nothing.
         Select Case nCPanelState
-            Case 0
+            Case CPANEL_NEW
                 ' No Counters yet
-                SetCPanelControls(2, True, False, True, True)
+                SetCPanelControls(CPANEL_CHANGE, True, False, True, True)
 
-            Case 2
+            Case CPANEL_CHANGE
                 ' Change Mode
                 If txtAliasName.Text = "" Or txtCounterID.Text = "" Then
-                    MsgBox(myMsg.GetString(11), MsgBoxStyle.Critical)
+                    MsgBox(myMsg.GetString(UserMessages.Codes.FILL_IN_ALL_FIELDS), MsgBoxStyle.Critical)
                     Exit Sub
                 ElseIf rbtnModbus.Checked = True Then
                     Dim n As Integer
@@ -734,36 +734,36 @@ Partial Public Class Form1
                     ' skip both checks.
                     For n = 0 To txtCounterID.Text.Length - 1
                         If Char.IsNumber(txtCounterID.Text.Chars(n)) = False Then
-                            MsgBox(myMsg.GetString(4), MsgBoxStyle.Critical)
+                            MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_MODBUS_ADR), MsgBoxStyle.Critical)
                             Exit Sub
                         End If
                     Next
                     If Val(txtCounterID.Text) = 0 Or Val(txtCounterID.Text) > 254 Then
-                        MsgBox(myMsg.GetString(4), MsgBoxStyle.Critical)
+                        MsgBox(myMsg.GetString(UserMessages.Codes.INVALID_MODBUS_ADR), MsgBoxStyle.Critical)
                         Exit Sub
                     End If
                 End If
                 ' change counters.xml
-                If UpdateCountersXml(2, CType(listCounters.SelectedItem, String), txtCounterID.Text, rbtnRs485.Checked, "No") = False Then
+                If UpdateCountersXml(XML_CHANGE, CType(listCounters.SelectedItem, String), txtCounterID.Text, rbtnRs485.Checked, "No") = False Then
                     Exit Sub
                 End If
                 ' A ticked counter is polled at its new ID or address from now on.
                 If myHashPoll.ContainsKey(listCounters.SelectedItem) Then myHashPoll(listCounters.SelectedItem) = txtCounterID.Text
-                MsgBox(myMsg.GetString(10), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.CHANGE_DONE), MsgBoxStyle.Information)
                 CleanUpCounterPage()
-                SetCPanelControls(0, False, True, False, False)
+                SetCPanelControls(CPANEL_NEW, False, True, False, False)
                 ' Refresh the counter lists
                 FillInCounterLists()
         End Select
     End Sub
 
     Private Sub btnDeleteCounter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteCounter.Click
-        If nCPanelState = 0 Then
-            ' Deletion runs only in state 0, and only after the user confirms.
-            If MsgBox(myMsg.GetString(14), MsgBoxStyle.OkCancel + MsgBoxStyle.Information) = MsgBoxResult.Ok Then
+        If nCPanelState = CPANEL_NEW Then
+            ' Deletion runs only in CPANEL_NEW, and only after the user confirms.
+            If MsgBox(myMsg.GetString(UserMessages.Codes.CONFIRM_REMOVE), MsgBoxStyle.OkCancel + MsgBoxStyle.Information) = MsgBoxResult.Ok Then
                 ' Delete Counter
                 ' Change counters.xml
-                If UpdateCountersXml(0, CType(listCounters.SelectedItem, String), "", rbtnRs485.Checked, "") = False Then
+                If UpdateCountersXml(XML_REMOVE, CType(listCounters.SelectedItem, String), "", rbtnRs485.Checked, "") = False Then
                     Exit Sub
                 End If
                 ' Remove item from polllist
@@ -786,7 +786,7 @@ Partial Public Class Form1
                 FillInCounterLists()
             End If
         End If
-        SetCPanelControls(0, False, True, False, False)
+        SetCPanelControls(CPANEL_NEW, False, True, False, False)
         CleanUpCounterPage()
     End Sub
 
@@ -801,7 +801,7 @@ Partial Public Class Form1
             ' read-only, so the copy can be replaced later.
             File.Copy(CountersXml, sDirectory & "\counters.xml", True)
             File.SetAttributes(sDirectory & "\counters.xml", FileAttributes.Normal)
-            MsgBox(myMsg.GetString(15) & vbCrLf & sDirectory, MsgBoxStyle.Information)
+            MsgBox(myMsg.GetString(UserMessages.Codes.LIST_EXPORTED) & vbCrLf & sDirectory, MsgBoxStyle.Information)
         End If
     End Sub
 
@@ -816,13 +816,13 @@ Partial Public Class Form1
                 ' The current counter list is replaced wholesale by the imported file.
                 File.Copy(sDirectory & "\counters.xml", CountersXml, True)
                 File.SetAttributes(CountersXml, FileAttributes.Normal)
-                MsgBox(myMsg.GetString(16), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.LIST_IMPORTED), MsgBoxStyle.Information)
                 FillInCounterLists()
                 FillInPollList()
                 CleanUpCounterPage()
             Else
                 ' Shows the same message used when counters.xml is missing.
-                MsgBox(myMsg.GetString(17), MsgBoxStyle.Information)
+                MsgBox(myMsg.GetString(UserMessages.Codes.FILE_NOT_FOUND), MsgBoxStyle.Information)
             End If
         End If
     End Sub

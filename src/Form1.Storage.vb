@@ -61,21 +61,21 @@ Partial Public Class Form1
                 Dim lDiff As Long = DateDiff(DateInterval.Second, Now, pickerStartTime.Value)
                 If lDiff <= 0 Then
                     bStorageActive = True
-                    MsgBox(myMsg.GetString(23), MsgBoxStyle.Information)
+                    MsgBox(myMsg.GetString(UserMessages.Codes.STORAGE_STARTED), MsgBoxStyle.Information)
                     lblStorageState.Text = myMsg.sStorageActive
                 Else
                     myStorageTimer.Enabled = True
                     lblStorageState.Text = myMsg.sStorageWaiting
-                    MsgBox(myMsg.GetString(24), MsgBoxStyle.Information)
+                    MsgBox(myMsg.GetString(UserMessages.Codes.STORAGE_DELAYED), MsgBoxStyle.Information)
                 End If
             Else
-                MsgBox(myMsg.GetString(25), MsgBoxStyle.Critical)
+                MsgBox(myMsg.GetString(UserMessages.Codes.STORAGE_NOT_STARTED), MsgBoxStyle.Critical)
                 Exit Sub
             End If
         Else 'Start storage now
             bStorageActive = True
             lblStorageState.Text = myMsg.sStorageActive
-            MsgBox(myMsg.GetString(23), MsgBoxStyle.Information)
+            MsgBox(myMsg.GetString(UserMessages.Codes.STORAGE_STARTED), MsgBoxStyle.Information)
         End If
 
         ' Adjust start-/stop-buttons and other fields

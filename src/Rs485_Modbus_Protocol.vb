@@ -1203,8 +1203,8 @@ Public Class Rs485_Modbus_Protocol
             _COMPort = Value
             ' Only the Italian and English messages get the port number. Value + 1 matches Port =
             ' nPort + 1 in OpenComPort.
-            errItArray(2) = "Apertura porta COM" & Value + 1 & " fallita!"
-            errEngArray(2) = "COM" & Value + 1 & " port opening failed!"
+            errItArray(ErrCodes.OPEN_COM_FAILED) = "Apertura porta COM" & Value + 1 & " fallita!"
+            errEngArray(ErrCodes.OPEN_COM_FAILED) = "COM" & Value + 1 & " port opening failed!"
         End Set
     End Property
 
