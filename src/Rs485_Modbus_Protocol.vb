@@ -75,14 +75,14 @@ Public Class Rs485_Modbus_Protocol
     ''' </summary>
     Private nSizeSingleEnergy() As Integer = New Integer(12) {WR, WR, WR, QW, QW, DW, QW, QW, QW, QW, QW, QW, DW}
     Private nSizeSingleMulti() As Integer = New Integer(17) {WR, WR, WR, QW, QW, DW, QW, QW, QW, QW, QW, QW, DW, DW, DW, DW, DW, DW}
-    Private nSizeThreeEnergy() As Integer = New Integer(RTU_RESET_CMD) {WR, WR, WR, _
+    Private nSizeThreeEnergy() As Integer = New Integer(RTU_THREE_ENERGY_RECORDS - 1) {WR, WR, WR, _
         QW, QW, QW, QW, QW, QW, QW, QW, _
         DW, DW, DW, _
         QW, QW, QW, QW, QW, QW, QW, QW, QW, QW, _
         QW, QW, QW, QW, QW, QW, QW, QW, QW, QW, _
         QW, QW, QW, QW, QW, _
         DW, DW, DW, QW}
-    Private nSizeThreeMulti() As Integer = New Integer(RTU_RESET_CMD + 18) {WR, WR, WR, _
+    Private nSizeThreeMulti() As Integer = New Integer(RTU_THREE_MULTI_RECORDS - 1) {WR, WR, WR, _
         QW, QW, QW, QW, QW, QW, QW, QW, _
         DW, DW, DW, _
         QW, QW, QW, QW, QW, QW, QW, QW, QW, QW, _
@@ -699,7 +699,7 @@ Public Class Rs485_Modbus_Protocol
                     End If
                     nRealIndex = orderSingleMulti(nIndex)
                 Case Rs485_Modbus_Protocol.CounterTypes.THREE_ENERGY
-                    If nIndex > RTU_RESET_CMD Then
+                    If nIndex > RTU_THREE_ENERGY_RECORDS - 1 Then
                         Exit Select
                     End If
                     nRealIndex = nIndex
@@ -784,7 +784,7 @@ Public Class Rs485_Modbus_Protocol
         End If
         ' For ASCII this compares the first decoded byte, since myBuffer has already been
         ' converted.
-        If myBuffer(0) <> CInt(sRspPollID) Then
+        If myBuffer(RTU_MODBUS_ADR) <> CInt(sRspPollID) Then
             SetError(ErrCodes.INVALID_ID_RESPONSE)
             Return False
         End If
@@ -850,7 +850,7 @@ Public Class Rs485_Modbus_Protocol
                 ' The device type byte is at RTU_DEVICE_TYPE (3) when Form1.nRtuFloatFormat equals
                 ' the value format. Each unit of difference moves it by one byte, so 1 and 0 read
                 ' byte 4. The firmware and overflow bytes below shift the same way.
-                Select Case myBuffer(3 + Form1.nRtuFloatFormat - nRtuFormat)
+                Select Case myBuffer(RTU_DEVICE_TYPE + Form1.nRtuFloatFormat - nRtuFormat)
                     Case 0
                         _CounterType = CounterTypes.CT_ERROR
                         SetError(ErrCodes.NO_PROTOCOL)
@@ -864,7 +864,7 @@ Public Class Rs485_Modbus_Protocol
                     Case 2
                         _CounterType = CounterTypes.THREE_ENERGY
                         nRtuRegisterSize = nSizeThreeMulti
-                        _RecordCount = 43
+                        _RecordCount = RTU_THREE_ENERGY_RECORDS
                     Case 3
                         _CounterType = CounterTypes.SINGLE_MULTI
                         nRtuRegisterSize = nSizeThreeMulti
@@ -928,7 +928,7 @@ Public Class Rs485_Modbus_Protocol
                             ' When Form1.nRtuFloatFormat is 0, the first received byte of the
                             ' value becomes the least significant byte for BitConverter.ToSingle.
                             ' Otherwise the order is reversed.
-                            If nRtuRegisterSize(nRtuRegisterIndex) = 4 Then
+                            If nRtuRegisterSize(nRtuRegisterIndex) = DW Then
                                 If Form1.nRtuFloatFormat = 0 Then
                                     sFloat(3) = myBuffer(i)
                                     sFloat(2) = myBuffer(i - 1)
@@ -961,7 +961,7 @@ Public Class Rs485_Modbus_Protocol
                         End Try
                         sValues(nRtuRegisterIndex) = Format(sValue, "0.##0")
                     Else
-                        If nRtuRegisterSize(nRtuRegisterIndex) = 4 Then
+                        If nRtuRegisterSize(nRtuRegisterIndex) = DW Then
                             ' A 4-byte integer is scaled by 1/10000, so bytes 00 00 10 27 show as
                             ' 1.
                             nRegValue = Convert.ToInt32(sByteValue(1) & sByteValue(0) & sByteValue(3) & sByteValue(2), 16)
