@@ -262,7 +262,6 @@ Public Class Rs485_Modbus_Protocol
     End Function
     Public Function GetQuantity(ByVal nIndex As Integer) As String
         Dim nRealIndex As Integer
-        Dim sQtyBlank As String
         nRealIndex = GetQuantityIndex(nIndex)
         If nRealIndex = OUT_OF_BOUND Then
             SetError(ErrCodes.INDEX_OUT_OF_BOUNDARY)
@@ -270,14 +269,10 @@ Public Class Rs485_Modbus_Protocol
         End If
         Select Case _Language
             Case "it-IT"
-                sQtyBlank = qtyItArray(nRealIndex)
                 ' Labels are padded to 46 characters; a longer label is returned whole.
-                sQtyBlank = sQtyBlank.PadRight(46)
-                Return sQtyBlank
+                Return qtyItArray(nRealIndex).PadRight(46)
             Case Else
-                sQtyBlank = qtyEngArray(nRealIndex)
-                sQtyBlank = sQtyBlank.PadRight(46)
-                Return sQtyBlank
+                Return qtyEngArray(nRealIndex).PadRight(46)
         End Select
     End Function
     Public Function GetValue(ByVal nIndex As Integer) As String
@@ -298,7 +293,6 @@ Public Class Rs485_Modbus_Protocol
     Public Function ModbusWriteSingleRegister(ByVal sID As String, ByVal nAddress As Integer, ByVal nValue As Integer) As Boolean
         Dim nCrc As Integer
         Dim nPos As Integer
-        Dim bRes As Boolean
         If Protocol = Protocols.MODBUS_RTU Then
             Dim ModbusFrame(7) As Byte
             sRspPollID = sID
@@ -337,8 +331,7 @@ Public Class Rs485_Modbus_Protocol
             moRS232.Write(ModbusFrame)
             RaiseEvent MsgSent(ModbusFrame, False)
         End If
-        bRes = DoRead(True)
-        Return bRes
+        Return DoRead(True)
     End Function
     Public Function OpenComPort(ByVal nPort As Integer, ByVal sBaudRate As String, ByVal sParity As String, ByVal sStopBits As String) As Boolean
         moRS232 = New Rs232
@@ -736,14 +729,13 @@ Public Class Rs485_Modbus_Protocol
     Private Function ModbusRtuCrc(ByVal Frame() As Byte, ByVal nLength As Integer) As Integer
         Dim nCRC As Integer = &HFFFF
         Dim i As Integer
-        Dim temp, temp2 As Integer
+        Dim nLowBit As Integer
         For i = 0 To nLength - 1
             nCRC = nCRC Xor Frame(i)
             For nBit As Integer = 0 To 7
-                temp = nCRC
-                temp2 = temp And &H1
+                nLowBit = nCRC And &H1
                 nCRC >>= 1
-                If temp2 = 1 Then
+                If nLowBit = 1 Then
                     nCRC = nCRC Xor &HA001
                 End If
             Next
@@ -761,12 +753,11 @@ Public Class Rs485_Modbus_Protocol
         End If
     End Function
     Private Function ParseDataModbus(ByVal bWaitRsp As Boolean) As Boolean
-        Dim sTemp As New StringBuilder
         Dim nCrc As Integer
         Dim i, j As Integer
         Dim sByteValue(7) As String
-        Dim sFloat(3) As Byte
-        Dim sValue As Single
+        Dim bsFloat(3) As Byte
+        Dim fValue As Single
         Dim nStart, nEnd As Integer
         Dim nRegValue As Integer
         Dim nQuadValue As Long
@@ -887,12 +878,12 @@ Public Class Rs485_Modbus_Protocol
                 If nRtuFormat = 0 Then
                     ' The tariff float is taken in received byte order and shown plus one, so a
                     ' stored 0 appears as 1.
-                    sFloat(3) = myBuffer(RTU_TARIFF + 3)
-                    sFloat(2) = myBuffer(RTU_TARIFF + 2)
-                    sFloat(1) = myBuffer(RTU_TARIFF + 1)
-                    sFloat(0) = myBuffer(RTU_TARIFF)
-                    sValue = BitConverter.ToSingle(sFloat, 0)
-                    sValues(2) = CStr(CInt(sValue) + 1)
+                    bsFloat(3) = myBuffer(RTU_TARIFF + 3)
+                    bsFloat(2) = myBuffer(RTU_TARIFF + 2)
+                    bsFloat(1) = myBuffer(RTU_TARIFF + 1)
+                    bsFloat(0) = myBuffer(RTU_TARIFF)
+                    fValue = BitConverter.ToSingle(bsFloat, 0)
+                    sValues(2) = CStr(CInt(fValue) + 1)
                 Else
                     j = 0
                     For i = RTU_TARIFF To RTU_TARIFF + 3
@@ -930,36 +921,36 @@ Public Class Rs485_Modbus_Protocol
                             ' Otherwise the order is reversed.
                             If nRtuRegisterSize(nRtuRegisterIndex) = DW Then
                                 If Form1.nRtuFloatFormat = 0 Then
-                                    sFloat(3) = myBuffer(i)
-                                    sFloat(2) = myBuffer(i - 1)
-                                    sFloat(1) = myBuffer(i - 2)
-                                    sFloat(0) = myBuffer(i - 3)
+                                    bsFloat(3) = myBuffer(i)
+                                    bsFloat(2) = myBuffer(i - 1)
+                                    bsFloat(1) = myBuffer(i - 2)
+                                    bsFloat(0) = myBuffer(i - 3)
                                 Else
-                                    sFloat(3) = myBuffer(i - 3)
-                                    sFloat(2) = myBuffer(i - 2)
-                                    sFloat(1) = myBuffer(i - 1)
-                                    sFloat(0) = myBuffer(i)
+                                    bsFloat(3) = myBuffer(i - 3)
+                                    bsFloat(2) = myBuffer(i - 2)
+                                    bsFloat(1) = myBuffer(i - 1)
+                                    bsFloat(0) = myBuffer(i)
                                 End If
                             Else
                                 ' For an 8-byte value, only its first four bytes, i-7 to i-4, form
                                 ' the float. The last four are skipped.
                                 If Form1.nRtuFloatFormat = 0 Then
-                                    sFloat(3) = myBuffer(i - 4)
-                                    sFloat(2) = myBuffer(i - 5)
-                                    sFloat(1) = myBuffer(i - 6)
-                                    sFloat(0) = myBuffer(i - 7)
+                                    bsFloat(3) = myBuffer(i - 4)
+                                    bsFloat(2) = myBuffer(i - 5)
+                                    bsFloat(1) = myBuffer(i - 6)
+                                    bsFloat(0) = myBuffer(i - 7)
                                 Else
-                                    sFloat(3) = myBuffer(i - 7)
-                                    sFloat(2) = myBuffer(i - 6)
-                                    sFloat(1) = myBuffer(i - 5)
-                                    sFloat(0) = myBuffer(i - 4)
+                                    bsFloat(3) = myBuffer(i - 7)
+                                    bsFloat(2) = myBuffer(i - 6)
+                                    bsFloat(1) = myBuffer(i - 5)
+                                    bsFloat(0) = myBuffer(i - 4)
                                 End If
                             End If
-                            sValue = BitConverter.ToSingle(sFloat, 0)
+                            fValue = BitConverter.ToSingle(bsFloat, 0)
                         Catch objEx As Exception
                             _ReadErrorMessage = "Error: " & objEx.Message
                         End Try
-                        sValues(nRtuRegisterIndex) = Format(sValue, "0.##0")
+                        sValues(nRtuRegisterIndex) = Format(fValue, "0.##0")
                     Else
                         If nRtuRegisterSize(nRtuRegisterIndex) = DW Then
                             ' A 4-byte integer is scaled by 1/10000, so bytes 00 00 10 27 show as
@@ -993,15 +984,15 @@ Public Class Rs485_Modbus_Protocol
     Private Function ParseDataOldRs485() As Boolean
         Dim sTemp As New StringBuilder
         Dim i As Integer
-        Dim sState As Integer
+        Dim nState As Integer
         Dim n As Integer = 0
-        sState = 0
+        nState = 0
         ' The old reply has no device type field. Its values are mapped through orderOldType
         ' regardless of _CounterType.
         For i = 0 To nRead - 1
             If ChrW(myBuffer(i)) = "#" Then
-                If sState = 0 Then
-                    sState = 2
+                If nState = 0 Then
+                    nState = 2
                     'Controllo che l'ID coincida
                     If sRspPollID <> sTemp.ToString Then
                         SetError(ErrCodes.INVALID_ID_RESPONSE)
@@ -1026,24 +1017,24 @@ Public Class Rs485_Modbus_Protocol
     Private Function ParseDataRs485() As Boolean
         Dim sTemp As New StringBuilder
         Dim i As Integer
-        Dim sState As Integer
+        Dim nState As Integer
         Dim n As Integer = 0
-        sState = 0
+        nState = 0
         ' Reply fields each end with '#', and CR ends the reply. The first field is the poll ID,
         ' the second the device type, and the rest fill sValues from 0. Text after the last '#' is
         ' dropped. For example, "07#2#5#0#1#" plus CR, polled with ID "07", gives THREE_ENERGY,
         ' values "5", "0", "2" and RecordCount 3.
         For i = 0 To nRead - 1
             If ChrW(myBuffer(i)) = "#" Then
-                If sState = 0 Then
-                    sState = 1
+                If nState = 0 Then
+                    nState = 1
                     'Controllo che l'ID coincida
                     If sRspPollID <> sTemp.ToString Then
                         SetError(ErrCodes.INVALID_ID_RESPONSE)
                         Return False
                     End If
-                ElseIf sState = 1 Then
-                    sState = 2
+                ElseIf nState = 1 Then
+                    nState = 2
                     'Controllo che la tipologia del contatore sia valida
 
                     Select Case sTemp.ToString
