@@ -280,15 +280,14 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub ReadingTimeout(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         Dim sCounter As String = listDisplayReadings.Items(nPollIndex)
-        Dim sPhone As String = myHashPoll.Item(sCounter)
-        Dim I, nCounterType, nRecordCount As Integer
+        Dim sID As String = myHashPoll.Item(sCounter)
+        Dim I, nRecordCount As Integer
 
         btnRead.Enabled = False
 
-        If myRMP.Poll(sPhone) Then
+        If myRMP.Poll(sID) Then
             lblComState.Text = ""
             TabControl1.Refresh()
-            nCounterType = myRMP.CounterType
             nRecordCount = myRMP.RecordCount
 
             'there are values...
@@ -559,8 +558,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnSetSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetSend.Click
-        Dim sAddress As String
-
         ' The address is checked before the confirmation and before the port opens, so a rejected
         ' address never reaches the bus.
         If Not myRMP.CheckModbusAddress(txtSetAddress.Text) Then
@@ -575,9 +572,8 @@ Partial Public Class Form1
         TabControl1.Refresh()
 
         If myRMP.OpenComPort(listCOMPort.SelectedIndex, listCOMBaudRate.Text, listCOMParity.Text, listCOMStopBits.Text) = True Then
-            sAddress = myHashCounters(listCmdCounters.Text)
             myRMP.Protocol = Rs485_Modbus_Protocol.Protocols.CONFIG
-            If myRMP.SendModbusConfiguration(IIf(rbtnSetModbusRTU.Checked = True, True, False), txtSetAddress.Text, _
+            If myRMP.SendModbusConfiguration(rbtnSetModbusRTU.Checked, txtSetAddress.Text, _
                                    listSetSpeed.Text, listSetParity.Text, listSetStop.Text) Then
 
                 MsgBox(myMsg.GetString(UserMessages.Codes.CONFIG_SUCCESS), MsgBoxStyle.Information)
@@ -626,9 +622,7 @@ Partial Public Class Form1
     ''' carries over to another register.
     ''' </summary>
     Private Sub listWriteRegister_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles listWriteRegister.SelectedIndexChanged
-        Dim textb As String = listWriteRegister.Text
-
-        Select Case textb
+        Select Case listWriteRegister.Text
             Case "4112"
                 lblWriteRegisterDescription.Text = "Protocol type"
             Case "4113"

@@ -791,10 +791,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
-        Dim rStatus As System.Windows.Forms.DialogResult
-
-        rStatus = FolderBrowserDialog1.ShowDialog()
-        If rStatus = DialogResult.OK Then
+        If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
             Dim sDirectory As String
             sDirectory = FolderBrowserDialog1.SelectedPath
             ' Overwrites any counters.xml already in the target folder. Normal attributes clear
@@ -806,10 +803,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
-        Dim rStatus As System.Windows.Forms.DialogResult
-
-        rStatus = FolderBrowserDialog1.ShowDialog()
-        If rStatus = DialogResult.OK Then
+        If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
             Dim sDirectory As String
             sDirectory = FolderBrowserDialog1.SelectedPath
             If File.Exists(sDirectory & "\counters.xml") Then
