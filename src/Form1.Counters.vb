@@ -286,7 +286,7 @@ Partial Public Class Form1
         ' Get name from registry
         PathXml = System.Windows.Forms.Application.StartupPath
         myKey = Registry.LocalMachine
-        myDir = myKey.OpenSubKey("Software\\Dordanor\\Modbus Master")
+        myDir = myKey.OpenSubKey("Software\Dordanor\Modbus Master")
         ' Without the registry key, the files live in the startup folder.
         If IsNothing(myDir) Then
             PathXml = System.Windows.Forms.Application.StartupPath

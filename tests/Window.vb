@@ -12,7 +12,7 @@ Public Class Window
     Implements IDisposable
 
     ' Spelt as Form1_Load spells it: Mono caches a key by the name it was opened with.
-    Public Const KEY As String = "Software\\Dordanor\\Modbus Master"
+    Public Const KEY As String = "Software\Dordanor\Modbus Master"
     Public ReadOnly Form As Form1
     Public ReadOnly Folder As String
     Public ReadOnly Messages As New List(Of String)
