@@ -1,4 +1,4 @@
-' J7 and J8: polling meters from the Communication tab, and copying its lists.
+' Polling meters from the Communication tab, and copying its lists.
 Public Class CommunicationTests
 
     Private Const METERS As String = "07 1 float 12 0 0 1.5 2.5" & vbLf & "5 4 int 3 0 1 100.25" & vbLf

@@ -1,4 +1,4 @@
-' J2 to J6 and J16: the Counters tab, the counter families and the settings kept between runs.
+' The Counters tab, the counter families and the settings kept between runs.
 Public Class CountersTests
 
     Private Shared Function Counter(ByVal w As Window, ByVal sAlias As String) As XmlNode

@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports P = SocketServer.Rs485_Modbus_Protocol
 
-' J7's rules: one poll per protocol through Rs485_Modbus_Protocol against the stand-in meter, and
+' The polling rules: one poll per protocol through Rs485_Modbus_Protocol against the stand-in meter, and
 ' the errors a user meets.
 Public Class ProtocolTests
 

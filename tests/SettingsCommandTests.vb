@@ -1,4 +1,4 @@
-' J10 to J15: commands from the Settings tab to the stand-in meter, with production.txt beside
+' Commands from the Settings tab to the stand-in meter, with production.txt beside
 ' the program so that the production boxes are shown.
 Public Class SettingsCommandTests
     Implements IDisposable

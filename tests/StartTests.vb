@@ -1,6 +1,6 @@
 Imports System.Globalization
 
-' J1: starting the program.
+' Starting the program.
 Public Class StartTests
 
     <Fact>

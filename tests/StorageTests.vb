@@ -1,4 +1,4 @@
-' J9: storing readings as CSV from the Settings tab while the Communication tab polls.
+' Storing readings as CSV from the Settings tab while the Communication tab polls.
 Public Class StorageTests
 
     Private Const METERS As String = "07 1 float 12 0 0 1.5 2.5" & vbLf
